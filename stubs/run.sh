@@ -14,5 +14,5 @@ export LD_LIBRARY_PATH="$PWD/stubs"
 if [ -n "$DISPLAY" ]; then
     mono src/bin/Debug/net48/GetServicesInSvchost.exe
 else
-    xvfb-run -a mono src/bin/Debug/net48/GetServicesInSvchost.exe
+    xvfb-run -a -s -noreset mono src/bin/Debug/net48/GetServicesInSvchost.exe
 fi
